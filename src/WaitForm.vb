@@ -1,0 +1,3 @@
+Public Class WaitForm
+
+End Class
