@@ -238,6 +238,7 @@ Public Class LoginForm1
                             apprunning = 3
                             SetText("ICR Terminal Requires a password." + vbCrLf)
                             MsgBox("ICR Terminal requires a password. Please enter correct password in password box", MsgBoxStyle.Critical, "Password Error on EPOS Terminal")
+                            endln = 0
 
                         Else
                             If (responseline.Length > 20) Then
