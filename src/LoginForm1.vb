@@ -199,6 +199,7 @@ Public Class LoginForm1
                     ' Enter the listening loop.
                     ' Read the first batch of the TcpServer response bytes.
                     Dim bytes As Int32 = stream.Read(ENDMESS, 0, ENDMESS.Length)
+                    If bytes = 0 Then Exit While
                     responseData = System.Text.Encoding.Default.GetString(ENDMESS, 0, bytes)
                     responseData = responseData.Replace("œ", "£")
 
@@ -209,7 +210,7 @@ Public Class LoginForm1
                         endln = responseData.Length
                     End If
 
-                    While (endln > 0)
+                    While (responseData <> "")
                         Dim responseline As String
                         responseline = responseData.Substring(0, endln)
                         If (endln = responseData.Length) Then
@@ -238,7 +239,7 @@ Public Class LoginForm1
                             apprunning = 3
                             SetText("ICR Terminal Requires a password." + vbCrLf)
                             MsgBox("ICR Terminal requires a password. Please enter correct password in password box", MsgBoxStyle.Critical, "Password Error on EPOS Terminal")
-                            endln = 0
+                            responseData = ""
 
                         Else
                             If (responseline.Length > 20) Then
@@ -263,9 +264,10 @@ Public Class LoginForm1
                 SetText("Connection Lost" + vbCrLf)
             Catch e As System.Net.Sockets.SocketException
                 SetText("Connection Lost" + vbCrLf)
+            Finally
+                stream.Close()
+                client.Close()
             End Try
-            stream.Close()
-            client.Close()
         Catch e As Exception
             SetText("Till Disconnection - Probably Turned OFF" + vbCrLf + e.Message)
         End Try

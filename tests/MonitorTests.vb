@@ -59,6 +59,33 @@ Public Class MonitorTests
     End Sub
 
     <Fact>
+    Public Sub MonitoringReadsALineEndSplitAcrossReadsAndConnectsAgain()
+        Till.ClearSettings()
+        ' The first line fills a 257-byte read but for its LF, so the next read begins with that LF.
+        Dim journal = {"SALE FINALISED" & Space(234) & "12:41:07", "       CHECK PICKUP COUNT:    12"}
+        Dim terminal As New Till(journal)
+        Using dvr As New UdpClient(New IPEndPoint(IPAddress.Loopback, 0))
+            Dim form = OpenBehindLicence(dvr)
+            Try
+                form.Monitor_START(Nothing, Nothing)
+                Assert.True(WaitFor(Function() Field(form, "OK").Text = "&Stop Monitoring"))
+                ' Holding the window holds the reader too, so the next line arrives behind that LF.
+                Threading.Thread.Sleep(1000)
+                Assert.True(WaitFor(Function() Field(form, "LiveData").Text.Contains("CHECK PICKUP COUNT")))
+
+                ' The till, done with its journal, turns off and on again.
+                Threading.Thread.Sleep(500)
+                terminal.Dispose()
+                terminal = New Till(journal)
+                Assert.True(WaitFor(Function() terminal.Commands.Contains("data.xml?<GETJOURNAL>"), 15))
+            Finally
+                Click(form, "Cancel")
+                terminal.Dispose()
+            End Try
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub TillPasswordIsAskedForOrLogsIn()
         Till.ClearSettings()
         Using till As New Till({"SALE FINALISED   12:41:07"}, "secret"),
