@@ -380,7 +380,7 @@ Public Class LoginForm1
                 firstword = StripGETfirst(newact)
 
                 endwords = StripGETendchrs(newact)
-                newact = StripENDspace(newact.Replace(endwords, ""))
+                newact = StripENDspace(If(newact.EndsWith(endwords), newact.Substring(0, newact.Length - endwords.Length), newact))
                 newact = StripSTARTspace(newact.Substring(firstword.Length))
 
                 Dim stringiz As String
@@ -393,7 +393,7 @@ Public Class LoginForm1
 
                     If (PriceFavours.Checked = True) Then
                         stringiz = firstword + " " + newact
-                        While (stringiz.Length > 20)
+                        While (stringiz.Length > 20 AndAlso newact <> "")
                             newact = newact.Substring(0, newact.Length - 1)
                             stringiz = firstword + " " + newact
                         End While

@@ -119,7 +119,9 @@ Public Class MonitorTests
                        "SALE FINALISED   12:41:07",
                        "       CHECK PICKUP COUNT:    12",
                        "       CURRENT CHECK TOTAL  £87.40",
-                       "MODE CHANGE, MANAGER MODE ENTERED"}
+                       "MODE CHANGE, MANAGER MODE ENTERED",
+                       "- - - - - - - - - - - - - -",
+                       "------------------------------"}
         Using till As New Till(journal),
               dvr As New UdpClient(New IPEndPoint(IPAddress.Loopback, 0))
             Dim form = OpenBehindLicence(dvr)
@@ -130,7 +132,9 @@ Public Class MonitorTests
                           "SALE FINALISED      ",
                           "CHECK COUNT       12",
                           "CHECK VAL     ?87.40",
-                          "MANAGER MODE ENTERED"}, NewestLines(Received(dvr, journal.Length)))
+                          "MANAGER MODE ENTERED",
+                          "- - - - - - - - - --",
+                          "--------------------"}, NewestLines(Received(dvr, journal.Length)))
             Click(form, "OK")
 
             Box(form, "PriceFavours").Checked = True
@@ -140,6 +144,7 @@ Public Class MonitorTests
             Dim lines = NewestLines(Received(dvr, journal.Length))
             Assert.Equal("LARGE FRIES WITH CHE", lines(1))
             Assert.Equal("CHECK VAL      87.40", lines(4))
+            Assert.Equal({"- - - - - - - - - - ", "--------------------"}, lines.Skip(6))
             Click(form, "OK")
             form.Close()
         End Using
