@@ -936,7 +936,7 @@ Public Class LoginForm1
     End Sub
 
     Private Sub LoginForm1_FormClosing(ByVal sender As System.Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles MyBase.FormClosing
-        If apprunning = (True) Then
+        If apprunning = 1 AndAlso OK.Text <> "&Start Monitor" Then
             Me.WindowState = FormWindowState.Minimized
             e.Cancel = True
 

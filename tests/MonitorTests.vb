@@ -51,6 +51,9 @@ Public Class MonitorTests
             Assert.Equal({"TILL1SALE FINALISED" & Space(66) & vbCrLf,
                           "TILL1SALE FINALISED      CHECK COUNT       12" & Space(40) & vbCrLf}, Received(dvr, 2))
 
+            ' Closing the window while monitoring runs only minimizes it (no window manager here shows that).
+            form.Close()
+            Assert.False(form.IsDisposed)
             Click(form, "OK")
             Assert.Equal("&Start Monitor", Field(form, "OK").Text)
             Click(form, "Cancel")
