@@ -484,8 +484,8 @@ Public Class LoginForm1
 
     Public Shared Function StripENDspace(ByVal str As String) As String
 
-        While str.IndexOf("Â£") > 0
-            str = str.Substring(0, str.IndexOf("Â£") - 1) + str.Substring(str.IndexOf("Â£") + 1)
+        While str.IndexOf("Â£") >= 0
+            str = str.Substring(0, str.IndexOf("Â£")) + str.Substring(str.IndexOf("Â£") + 1)
         End While
         Dim barelen As Integer
         barelen = str.Length
@@ -886,10 +886,12 @@ Public Class LoginForm1
 
         Dim ttf As Object = My.Resources.Erika_Type
         Dim privateFonts As New System.Drawing.Text.PrivateFontCollection()
+        Dim pinned = System.Runtime.InteropServices.GCHandle.Alloc(ttf, System.Runtime.InteropServices.GCHandleType.Pinned)
         ' Create the memory font and load specific font into the font collection
         privateFonts.AddMemoryFont(System.Runtime.InteropServices.Marshal.UnsafeAddrOfPinnedArrayElement(ttf, 0), ttf.Length)
 
         Dim myFont = New Drawing.Font(privateFonts.Families(0), 9, FontStyle.Regular, GraphicsUnit.Point)
+        pinned.Free()
     End Sub
 
     Private Sub TextBox3_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles DVR_Port.TextChanged
