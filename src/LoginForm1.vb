@@ -99,8 +99,7 @@ Public Class LoginForm1
     End Function
 
     Protected Overrides Sub OnLoad(ByVal e As EventArgs)
-        Dim exception As Exception
-        Dim running As Object
+        Dim running As Integer
         MyBase.OnLoad(e)
 
 
@@ -124,7 +123,7 @@ Public Class LoginForm1
                 End If
                 WAITFORM.Refresh()
             End While
-        Catch exception
+        Catch
 
         End Try
         WAITFORM.Close()
@@ -581,8 +580,7 @@ Public Class LoginForm1
     End Function
     Public Shared Function UnicodeStringToBytes(ByVal str As String) As Array
 
-        Dim bytes As Array = System.Text.Encoding.Unicode.GetBytes(str)
-        Return bytes
+        Return System.Text.Encoding.Unicode.GetBytes(str)
 
     End Function
 
@@ -884,7 +882,7 @@ Public Class LoginForm1
             EPOS_IP.Text = "127.0.0.1"
         End If
 
-        Dim ttf As Object = My.Resources.Erika_Type
+        Dim ttf As Byte() = My.Resources.Erika_Type
         Dim privateFonts As New System.Drawing.Text.PrivateFontCollection()
         Dim pinned = System.Runtime.InteropServices.GCHandle.Alloc(ttf, System.Runtime.InteropServices.GCHandleType.Pinned)
         ' Create the memory font and load specific font into the font collection
