@@ -892,7 +892,7 @@ Public Class LoginForm1
         pinned.Free()
     End Sub
 
-    Private Sub TextBox3_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles DVR_Port.TextChanged
+    Private Sub DVR_Port_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles DVR_Port.TextChanged
         Writelicence()
     End Sub
 
